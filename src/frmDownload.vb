@@ -46,6 +46,8 @@ Public Class frmDownload
         ' The file name comes from the URL alone, so URLs ending in the same name share one cache
         ' file.
         fileLocation = cachePath + IO.Path.GetFileName(urlLocation)
+        Label2.Text = Label2.Text.Replace("[FN]", IO.Path.GetFileName(urlLocation))
+        IO.Directory.CreateDirectory(cachePath)
         If IO.File.Exists(fileLocation) Then
             IO.File.Delete(fileLocation)
         End If
@@ -83,6 +85,10 @@ Public Class frmDownload
             Me.ForeColor = Color.White
         End If
         PictureBox1.BackColor = My.Settings.Style
+    End Sub
+
+    Private Sub frmDownload_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
+        webC.CancelAsync()
     End Sub
 
     Private Sub webC_DownloadFileCompleted(sender As Object, e As System.ComponentModel.AsyncCompletedEventArgs) Handles webC.DownloadFileCompleted
