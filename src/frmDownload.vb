@@ -7,6 +7,7 @@ Public Class frmDownload
     Public WithEvents webC As New WebClient
     Public updateScheme As String = "[PERC]% | [CURRENT] KB downloaded out of [TOTAL] KB."
     Private cachePath As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) + "\Playtroy\Cache\"
+    Private retries As Integer
     Public Sub New(ByVal url As String)
 
         urlLocation = url
@@ -67,7 +68,7 @@ Public Class frmDownload
     End Sub
 
     Private Sub webC_DownloadProgressChanged(sender As Object, e As System.Net.DownloadProgressChangedEventArgs) Handles webC.DownloadProgressChanged
-        Label1.Text = updateScheme.Replace("[PERC]", e.ProgressPercentage).Replace("[CURRENT]", (e.BytesReceived() / 1024)).Replace("[TOTAL]", (e.TotalBytesToReceive() / 1024))
+        Label1.Text = updateScheme.Replace("[PERC]", e.ProgressPercentage).Replace("[CURRENT]", (e.BytesReceived() \ 1024)).Replace("[TOTAL]", (e.TotalBytesToReceive() \ 1024))
         ' Panel1 is 300 pixels wide, so 3 pixels per percent fills it at 100, e.g. 50% gives 150.
         PictureBox1.Size = New Size(e.ProgressPercentage * 3, PictureBox1.Size.Height)
     End Sub
@@ -101,8 +102,14 @@ Public Class frmDownload
                 webC.Dispose()
                 Me.Close()
             Else
-                ' Got an error.
-                webC.DownloadFileAsync(New Uri(urlLocation), fileLocation)
+                ' Got an error: try again up to three times, then close and leave the URL pending.
+                retries += 1
+                If retries <= 3 Then
+                    webC.DownloadFileAsync(New Uri(urlLocation), fileLocation)
+                Else
+                    webC.Dispose()
+                    Me.Close()
+                End If
 
             End If
         Else

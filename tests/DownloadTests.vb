@@ -20,7 +20,7 @@ Public Class DownloadTests
     End Sub
 
     ''' <summary>
-    ''' Sends Data in 10000-byte pieces: /slow... pauses 100 ms between them, /error... answers 500 the first time.
+    ''' Sends Data in 10000-byte pieces: /slow... pauses 100 ms between them, /error... answers 500 the first time, /missing... always 404.
     ''' </summary>
     Shared Sub Answer(c As HttpListenerContext)
         Dim name = c.Request.Url.AbsolutePath
@@ -29,7 +29,9 @@ Public Class DownloadTests
             first = Served.Add(name)
         End SyncLock
         Try
-            If name.StartsWith("/error") AndAlso first Then
+            If name.StartsWith("/missing") Then
+                c.Response.StatusCode = 404
+            ElseIf name.StartsWith("/error") AndAlso first Then
                 c.Response.StatusCode = 500
             Else
                 c.Response.ContentLength64 = Data.Length
@@ -72,9 +74,10 @@ Public Class DownloadTests
     End Sub
 
     <Fact>
-    Sub ErrorIsRetriedUntilTheFileIsThere()
+    Sub ErrorIsRetriedAndAPersistentOneClosesTheWindow()
         Run("error.bin")
         Assert.Equal(Data, File.ReadAllBytes(Path.Combine(Cache, "error.bin")))
+        Run("missing.bin")
     End Sub
 
     <Fact>
